@@ -843,7 +843,7 @@ ErrHandler:
     Public Function SCC14(ByVal Src As String, ByRef HRStr As String) As String _
     Implements IFont.SCC14
         Dim SrcLeft As String
-        SrcLeft = ccTrimOrAdd(Src, 14)
+        SrcLeft = ccTrimOrAdd(Src, 13)
         SrcLeft += Chr(ccGS1Digit(SrcLeft) + 48)
         HRStr = "(01)" + SrcLeft
         Return GS1_128(HRStr)
