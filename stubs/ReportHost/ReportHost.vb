@@ -6,6 +6,7 @@
 Module ReportHost
 
     Sub Main(ByVal Args() As String)
+        Console.OutputEncoding = New Text.UTF8Encoding(False)
         Dim Font As Object = CreateObject("CRUFLOneD.Font")
         Dim HRStr As String = String.Empty
         Select Case Args(0)
