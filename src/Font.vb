@@ -62,13 +62,13 @@ Public Class Font
                 ElseIf CharCode = 42 Then
                     CheckSum = CheckSum + 39
                 ElseIf CharCode = 36 Then
-                    CheckSum = CheckSum + 40
+                    CheckSum = CheckSum + 39
                 ElseIf CharCode = 47 Then
-                    CheckSum = CheckSum + 41
+                    CheckSum = CheckSum + 40
                 ElseIf CharCode = 43 Then
-                    CheckSum = CheckSum + 42
+                    CheckSum = CheckSum + 41
                 ElseIf CharCode = 37 Then
-                    CheckSum = CheckSum + 43
+                    CheckSum = CheckSum + 42
                 End If
             Next
             ' Example: "AB" sums 10 + 11 = 21, and 21 Mod 43 = 21 is emitted as "L", giving

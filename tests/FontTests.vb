@@ -14,6 +14,8 @@ Public Class FontTests
         ' A = 10, B = 11, sum 21 is "L".
         Assert.Equal("*ABL*", F.Code39("AB", True))
         Assert.Equal("*A~B*", F.Code39("A B", False))
+        ' $ = 39, / = 40, + = 41, % = 42, sum 162 Mod 43 = 33 is "X".
+        Assert.Equal("*$/+%X*", F.Code39("$/+%", True))
     End Sub
 
     <Fact>
