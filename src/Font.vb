@@ -111,11 +111,11 @@ ErrHandler:
         Src_Len = Len(Src)
         CheckSum = 104
         PrevMODE = 2
-        Code128Str = Chr(202) & String.Empty
+        Code128Str = Chr(202)
         ByteY = Asc(Mid(Src, 1, 1))
         If ByteY <= 31 And ByteY >= 0 Then
             PrevMODE = 1
-            Code128Str = Chr(201) & String.Empty
+            Code128Str = Chr(201)
             CheckSum = 103
         End If
         ' The start value is added once as is. The first data symbol gets weight 1 and each later
@@ -361,7 +361,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Src_Len = Len(Src)
         CheckSum = 103
-        Code128Str = Chr(201) & String.Empty
+        Code128Str = Chr(201)
         cdWeight = 1
         For Pos = 1 To Src_Len
             ByteY = Asc(Mid(Src, Pos, 1))
@@ -405,7 +405,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Src_Len = Len(Src)
         CheckSum = 104
-        Code128Str = Chr(202) & String.Empty
+        Code128Str = Chr(202)
         cdWeight = 1
         For Pos = 1 To Src_Len
             ByteY = Asc(Mid(Src, Pos, 1))
@@ -448,7 +448,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Src_Len = Len(Src)
         CheckSum = 105
-        Code128Str = Chr(203) & String.Empty
+        Code128Str = Chr(203)
         cdWeight = 1
         Pos = 1
         Do While Pos <= Src_Len
@@ -791,7 +791,7 @@ ErrHandler:
             End If
         End If
         Src_Len = Len(PaddedSrc)
-        Code128Str = Chr(198) & String.Empty
+        Code128Str = Chr(198)
         Pos = 1
         Do While Pos < Src_Len
             ' Here CheckSum holds the two-digit pair value, not a sum. Values 0 to 93 print as
