@@ -747,9 +747,7 @@ ErrHandler:
     ''' "01230000045".
     ''' </summary>
     Private Function ccE2A(ByVal EANSrc As String) As String
-        Dim EANChker As String
-        EANChker = Mid(EANSrc, 7, 1)
-        Select Case EANChker
+        Select Case Mid(EANSrc, 7, 1)
             Case "0", "1", "2"
                 ccE2A = Mid(EANSrc, 1, 3) + Mid(EANSrc, 7, 1) + "0000" + Mid(EANSrc, 4, 3)
             Case "3"
@@ -865,7 +863,6 @@ ErrHandler:
     Private Function ccTrimOrAdd(ByVal Src As String, ByVal LenNeeded As Integer) As String
         Dim TempStr As String
         Dim q As Integer
-        Dim TSrcx As String
         Dim Srcx_Len As Integer
         Srcx_Len = Len(Src)
         If Srcx_Len = LenNeeded Then
@@ -873,11 +870,10 @@ ErrHandler:
         ElseIf Srcx_Len > LenNeeded Then
             TempStr = Mid(Src, 1, LenNeeded)
         Else
-            TSrcx = Src
+            TempStr = Src
             For q = 1 To LenNeeded - Srcx_Len
-                TSrcx = "0" + TSrcx
+                TempStr = "0" + TempStr
             Next
-            TempStr = TSrcx
         End If
         Return TempStr
     End Function
