@@ -885,12 +885,12 @@ ErrHandler:
     Private Function ccGS1Digit(ByVal Src As String) As Integer
         Dim SrcCheckSum As Integer
         SrcCheckSum = 0
-        Dim cdSrc_Len As Integer, ccdByteY As Integer, ccdk As Integer
+        Dim cdSrc_Len As Integer, ccdPos As Integer, ccdDigit As Integer
         cdSrc_Len = Len(Src)
-        For ccdByteY = 1 To cdSrc_Len
-            ccdk = Asc(Mid(Src, cdSrc_Len - ccdByteY + 1, 1)) - 48
-            SrcCheckSum = SrcCheckSum + ccdk
-            If ccdByteY Mod 2 = 1 Then SrcCheckSum = SrcCheckSum + 2 * ccdk
+        For ccdPos = 1 To cdSrc_Len
+            ccdDigit = Asc(Mid(Src, cdSrc_Len - ccdPos + 1, 1)) - 48
+            SrcCheckSum = SrcCheckSum + ccdDigit
+            If ccdPos Mod 2 = 1 Then SrcCheckSum = SrcCheckSum + 2 * ccdDigit
         Next
         SrcCheckSum = 10 - SrcCheckSum Mod 10
         If SrcCheckSum = 10 Then SrcCheckSum = 0
